@@ -122,12 +122,12 @@ Public Class CustomXmlSerializer
     End Function
 
     ''' <summary>
-    ''' Sets the field or property named by the element. A read-only one is left alone.
+    ''' Sets the field or property named by the element. A read-only property is left alone.
     ''' </summary>
     Private Sub ReadMember(ByVal target As Object, ByVal element As XmlElement)
         Dim field As FieldInfo = target.GetType().GetField(element.Name, Members)
         If field IsNot Nothing Then
-            If Not field.IsInitOnly Then field.SetValue(target, ReadValue(element, field.FieldType, Nothing))
+            field.SetValue(target, ReadValue(element, field.FieldType, Nothing))
             Return
         End If
         Dim member As PropertyInfo = target.GetType().GetProperty(element.Name, Members)
