@@ -168,8 +168,8 @@ namespace CSharp_CustomXmlSerializer_Demo
             OptionsQuestion.Options.Add("$500,000 or More");
             OptionsQuestion.OtherOptions = new ArrayList();
             OptionsQuestion.OtherOptions.Add("Test");
-            OptionsQuestion.OtherOptions.Add(Convert.ToInt32(1));
-            OptionsQuestion.OtherOptions.Add(Convert.ToDouble(1.1));
+            OptionsQuestion.OtherOptions.Add(1);
+            OptionsQuestion.OtherOptions.Add(1.1);
             OptionsQuestion.TestArray = new string[2];
             OptionsQuestion.TestArray[0] = "Test Array 1";
             OptionsQuestion.TestArray[1] = "Test Array 2";
